@@ -1,0 +1,102 @@
+Imports iTunesLib
+
+Public Class iTunesPlayer
+    Private WithEvents m_iTunesApp As iTunesApp
+    Public Sub New()
+        m_iTunesApp = New iTunesAppClass
+    End Sub
+    Public Sub Play()
+        Try
+            CType(m_iTunesApp, IiTunes).Play()
+        Catch ex As Exception
+            Throw New Exception("iTunes error", ex)
+        End Try
+    End Sub
+    Public Sub Pause()
+        Try
+            CType(m_iTunesApp, IiTunes).Pause()
+        Catch ex As Exception
+            Throw New Exception("iTunes error", ex)
+        End Try
+    End Sub
+
+    Public Sub StopPlayer()
+        Try
+            CType(m_iTunesApp, IiTunes).Stop()
+        Catch ex As Exception
+            Throw New Exception("iTunes error", ex)
+        End Try
+    End Sub
+    Public Sub NextTrack()
+        Try
+            CType(m_iTunesApp, IiTunes).NextTrack()
+        Catch ex As Exception
+            Throw New Exception("iTunes error", ex)
+        End Try
+    End Sub
+    Public Sub PreviousTrack()
+        Try
+            CType(m_iTunesApp, IiTunes).PreviousTrack()
+        Catch ex As Exception
+            Throw New Exception("iTunes error", ex)
+        End Try
+    End Sub
+
+    Public Sub Dispose()
+        ' Only clears the field. Later calls on this instance throw and are wrapped as "iTunes
+        ' error".
+        m_iTunesApp = Nothing
+    End Sub
+    Private Function GetNextTrackToPlay() As IITTrack
+        Dim nextTrack As IITTrack = Nothing
+        Try
+            Dim index As Integer
+            Dim playlist As IITPlaylist
+            Dim tracks As IITTrackCollection
+            ' If CurrentTrack is Nothing, this access throws and surfaces as the wrapped error
+            ' below.
+            index = CType(m_iTunesApp, IiTunes).CurrentTrack.PlayOrderIndex
+            playlist = CType(m_iTunesApp, IiTunes).CurrentPlaylist
+            tracks = playlist.Tracks
+
+            ' No wrap-around. The next track is looked up only while index + 1 is below Count. For
+            ' example, with 5 tracks an index of 4 gives Nothing.
+            If index + 1 < tracks.Count Then
+                nextTrack = tracks.ItemByPlayOrder(index + 1)
+            End If
+        Catch ex As Exception
+            Throw New Exception("iTunes error", ex)
+        End Try
+        Return nextTrack
+    End Function
+
+    Public ReadOnly Property iTunesApp() As iTunesApp
+        Get
+            Return Me.m_iTunesApp
+        End Get
+    End Property
+
+    Public ReadOnly Property CurrentTrack() As IITTrack
+        Get
+            Try
+                ' Failures return Nothing here instead of throwing, unlike the transport methods.
+                Return CType(m_iTunesApp, IiTunes).CurrentTrack
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Get
+    End Property
+
+    Public ReadOnly Property NextTrackToPlay() As IITTrack
+        Get
+            ' Returns Nothing both when there is no next track and when the query fails, so
+            ' callers cannot tell the two apart.
+            Try
+                Return GetNextTrackToPlay()
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Get
+    End Property
+
+End Class
