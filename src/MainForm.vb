@@ -515,7 +515,11 @@ Public Class MainForm
         If IsPath = True Then
             URL = BASE_URL & URL
         End If
-        Process.Start(URL)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", URL) ' Mono cannot shell-execute a URL
+        Else
+            Process.Start(URL)
+        End If
     End Sub
 
     Private Function ToQueryString(ByVal Params As Dictionary(Of String, String)) As String
