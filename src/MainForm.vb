@@ -496,6 +496,7 @@ Public Class MainForm
         response = DirectCast(request.GetResponse(), System.Net.HttpWebResponse)
         Dim reader As System.IO.StreamReader = New System.IO.StreamReader(response.GetResponseStream)
         Dim document As String = reader.ReadToEnd()
+        response.Close() ' frees the connection: with two left open, later posts wait for one
         Dim xd As Xml.XmlDataDocument = New Xml.XmlDataDocument()
         ' With no resolver, LoadXml fetches no external DTDs or entities.
         xd.XmlResolver = Nothing
