@@ -2,13 +2,11 @@
 Public Class StartTests
     <Fact>
     Public Sub FirstStartReadsThePreferencesMakesAnIdOpensTheSiteAndShowsExpired()
-        FirstStart()
-        OnProgramThread(Sub()
-                            Settings.PlayFor = "45"
-                            Settings.ChangeEvery = "3"
-                            Settings.AlwaysOnTop = False
-                            Settings.ShowInTaskbar = False
-                        End Sub)
+        ResetPreferences(FirstRun:=True)
+        Settings.PlayFor = "45"
+        Settings.ChangeEvery = "3"
+        Settings.AlwaysOnTop = False
+        Settings.ShowInTaskbar = False
         RunProgram(Sub(form)
                        Assert.Equal("45", form.txtPlayFor.Text)
                        Assert.Equal("3", form.txtChangeEvery.Text)
