@@ -154,7 +154,7 @@ Friend Module Program
 
     ''' <summary>The lines the iTunes stand-in printed in this run.</summary>
     Public Function Said() As String()
-        Return Player.ToString().Split(New Char() {ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+        Return Player.ToString().Split(ControlChars.Lf).Where(Function(line) line.StartsWith("iTunes: ")).ToArray()
     End Function
 
     ''' <summary>The URLs the browser stand-in was given in this run.</summary>
