@@ -117,9 +117,10 @@ Friend Module Program
                 dialogs.Dispose()
                 start.Dispose()
             End Sub)
+        run.IsBackground = True
         run.SetApartmentState(ApartmentState.STA)
         run.Start()
-        run.Join()
+        If Not run.Join(60000) Then Throw New TimeoutException("The program did not end")
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
