@@ -59,9 +59,9 @@ Public Class iTunesPlayer
             playlist = CType(m_iTunesApp, IiTunes).CurrentPlaylist
             tracks = playlist.Tracks
 
-            ' No wrap-around. The next track is looked up only while index + 1 is below Count. For
-            ' example, with 5 tracks an index of 4 gives Nothing.
-            If index + 1 < tracks.Count Then
+            ' No wrap-around. Play-order indexes count from 1, so the next track is looked up only
+            ' while index + 1 is at most Count. For example, with 5 tracks an index of 5 gives Nothing.
+            If index + 1 <= tracks.Count Then
                 nextTrack = tracks.ItemByPlayOrder(index + 1)
             End If
         Catch ex As Exception

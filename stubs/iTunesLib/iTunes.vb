@@ -62,7 +62,7 @@ Friend Class Track
         End Get
     End Property
 
-    ' Counts from 0, as ItemByPlayOrder does.
+    ' Counts from 1, as ItemByPlayOrder does.
     Public ReadOnly Property PlayOrderIndex() As Integer Implements IITTrack.PlayOrderIndex
         Get
             Return m_Index
@@ -83,7 +83,7 @@ Public Class iTunesAppClass
             path = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Track).Assembly.Location), "tracks.txt")
         End If
         For Each line As String In IO.File.ReadAllLines(path)
-            If line.Trim() <> "" Then m_Tracks.Add(New Track(line, m_Tracks.Count))
+            If line.Trim() <> "" Then m_Tracks.Add(New Track(line, m_Tracks.Count + 1))
         Next
     End Sub
 
@@ -155,7 +155,7 @@ Public Class iTunesAppClass
 
     Public ReadOnly Property ItemByPlayOrder(ByVal Index As Integer) As IITTrack Implements IITTrackCollection.ItemByPlayOrder
         Get
-            Return m_Tracks(Index)
+            Return m_Tracks(Index - 1)
         End Get
     End Property
 End Class
