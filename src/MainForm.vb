@@ -126,6 +126,12 @@ Public Class MainForm
             ElseIf IsNumeric(txtChangeEvery.Text) = False Then
                 ShowError("Interval period must be a number")
                 Exit Sub
+            ElseIf CInt(txtChangeEvery.Text.Trim()) < 1 Then
+                ShowError("Interval period must be at least 1")
+                Exit Sub
+            ElseIf CInt(txtPlayFor.Text.Trim()) < 1 Then
+                ShowError("Play for period must be at least 1")
+                Exit Sub
             End If
 
             '//get new playlistid

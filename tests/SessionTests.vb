@@ -12,7 +12,9 @@ Public Class SessionTests
                        form.txtPlayFor.Text = "2"
                        form.txtChangeEvery.Text = "abc"
                        form.btnPlay.PerformClick()
-                       Assert.Equal({"Play for period must be a number", "Interval period must be a number"}, Errors)
+                       form.txtChangeEvery.Text = "0.4"
+                       form.btnPlay.PerformClick()
+                       Assert.Equal({"Play for period must be a number", "Interval period must be a number", "Interval period must be at least 1"}, Errors)
                        Assert.Empty(Said())
                        Assert.Equal("Play", form.btnPlay.Text)
                        form.txtChangeEvery.Text = "1"
