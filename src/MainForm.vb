@@ -436,9 +436,10 @@ Public Class MainForm
         'compute total time remaining
         If ShowTotalTime Then
             TimeDiff = New TimeSpan(0, 0, TotalSeconds - ElapsedSeconds)
-        Else
+        ElseIf CDbl(PeriodSeconds) > 0 Then
             ' Mod binds tighter than subtraction, so this is the period minus the seconds into the
-            ' current period. Period 60 at elapsed 75 gives 60 - 15 = 45, shown as "0:45".
+            ' current period. Period 60 at elapsed 75 gives 60 - 15 = 45, shown as "0:45". Before
+            ' the first session the period is 0 and the time left stays 0, shown as "0:00".
             TimeDiff = New TimeSpan(0, 0, CDbl(PeriodSeconds) - ElapsedSeconds Mod CDbl(PeriodSeconds))
         End If
         ' Minutes come from Floor(TotalMinutes), so an hour or more stays in minutes: 3525 seconds

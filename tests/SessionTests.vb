@@ -82,6 +82,9 @@ Public Class SessionTests
     <Fact>
     Public Sub StatusLabelTogglesSessionAndPeriodTimeAndTheChoiceIsKept()
         RunProgram(Sub(form)
+                       Raise(form.lblStatus, "OnClick")
+                       Assert.Equal("0:00", form.lblStatus.Text)
+                       Raise(form.lblStatus, "OnClick")
                        form.btnPlay.PerformClick()
                        Tick(form, 75)
                        Assert.Equal("58:45", form.lblStatus.Text)
