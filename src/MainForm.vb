@@ -344,7 +344,10 @@ Public Class MainForm
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         While RequestQueue.Count > 0
-            Dim params As Dictionary(Of String, String) = RequestQueue.Dequeue()
+            Dim params As Dictionary(Of String, String)
+            SyncLock RequestQueue
+                params = RequestQueue.Dequeue()
+            End SyncLock
             Dim queryString As String = ToQueryString(params)
 
             ' A failed post is dropped, not requeued. Catching it keeps the loop going, so later
@@ -475,7 +478,9 @@ Public Class MainForm
 
     Private Sub SendRequest(ByVal Params As Dictionary(Of String, String))
         ' The worker posts queued requests one at a time, in the order they were added.
-        RequestQueue.Enqueue(Params)
+        SyncLock RequestQueue
+            RequestQueue.Enqueue(Params)
+        End SyncLock
         If BackgroundWorker1.IsBusy = False Then
             BackgroundWorker1.RunWorkerAsync()
         End If
