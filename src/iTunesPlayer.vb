@@ -7,14 +7,14 @@ Public Class iTunesPlayer
     End Sub
     Public Sub Play()
         Try
-            CType(m_iTunesApp, IiTunes).Play()
+            m_iTunesApp.Play()
         Catch ex As Exception
             Throw New Exception("iTunes error", ex)
         End Try
     End Sub
     Public Sub Pause()
         Try
-            CType(m_iTunesApp, IiTunes).Pause()
+            m_iTunesApp.Pause()
         Catch ex As Exception
             Throw New Exception("iTunes error", ex)
         End Try
@@ -22,21 +22,21 @@ Public Class iTunesPlayer
 
     Public Sub StopPlayer()
         Try
-            CType(m_iTunesApp, IiTunes).Stop()
+            m_iTunesApp.Stop()
         Catch ex As Exception
             Throw New Exception("iTunes error", ex)
         End Try
     End Sub
     Public Sub NextTrack()
         Try
-            CType(m_iTunesApp, IiTunes).NextTrack()
+            m_iTunesApp.NextTrack()
         Catch ex As Exception
             Throw New Exception("iTunes error", ex)
         End Try
     End Sub
     Public Sub PreviousTrack()
         Try
-            CType(m_iTunesApp, IiTunes).PreviousTrack()
+            m_iTunesApp.PreviousTrack()
         Catch ex As Exception
             Throw New Exception("iTunes error", ex)
         End Try
@@ -55,8 +55,8 @@ Public Class iTunesPlayer
             Dim tracks As IITTrackCollection
             ' If CurrentTrack is Nothing, this access throws and surfaces as the wrapped error
             ' below.
-            index = CType(m_iTunesApp, IiTunes).CurrentTrack.PlayOrderIndex
-            playlist = CType(m_iTunesApp, IiTunes).CurrentPlaylist
+            index = m_iTunesApp.CurrentTrack.PlayOrderIndex
+            playlist = m_iTunesApp.CurrentPlaylist
             tracks = playlist.Tracks
 
             ' No wrap-around. Play-order indexes count from 1, so the next track is looked up only
@@ -80,7 +80,7 @@ Public Class iTunesPlayer
         Get
             Try
                 ' Failures return Nothing here instead of throwing, unlike the transport methods.
-                Return CType(m_iTunesApp, IiTunes).CurrentTrack
+                Return m_iTunesApp.CurrentTrack
             Catch ex As Exception
                 Return Nothing
             End Try
