@@ -260,7 +260,7 @@ Public Class MainForm
         End If
 
         '//update preferences
-        lblStatus.Text = FormatTime(TotalTime, CStr(IntervalPeriod), ElapsedTime, StatusView = StatusViewTypes.TotalCount)
+        lblStatus.Text = FormatTime(TotalTime, IntervalPeriod, ElapsedTime, StatusView = StatusViewTypes.TotalCount)
         My.Settings.StatusView = StatusView
         My.Settings.Save()
     End Sub
@@ -376,7 +376,7 @@ Public Class MainForm
         TotalTime = TimeToRun
         IntervalPeriod = ChangeEvery
 
-        lblStatus.Text = FormatTime(TotalTime, CStr(IntervalPeriod), ElapsedTime, StatusView = StatusViewTypes.TotalCount)
+        lblStatus.Text = FormatTime(TotalTime, IntervalPeriod, ElapsedTime, StatusView = StatusViewTypes.TotalCount)
         ProgressBar.Minimum = 0
         ProgressBar.Maximum = IntervalPeriod
         ' IntervalPeriod must be nonzero here and in UpdateInterval, because Mod by zero throws.
@@ -390,7 +390,7 @@ Public Class MainForm
     ''' </summary>
     Private Function UpdateInterval() As Integer
         ElapsedTime += 1
-        lblStatus.Text = FormatTime(TotalTime, CStr(IntervalPeriod), ElapsedTime, StatusView = StatusViewTypes.TotalCount)
+        lblStatus.Text = FormatTime(TotalTime, IntervalPeriod, ElapsedTime, StatusView = StatusViewTypes.TotalCount)
         ' A track change falls on every whole multiple of IntervalPeriod. With Change every 1 (60
         ' s), changes happen at seconds 60, 120, 180 and so on. The value stays between 0 and
         ' IntervalPeriod - 1, within the progress bar's Maximum.
@@ -434,16 +434,16 @@ Public Class MainForm
         Return ElapsedTime
     End Function
 
-    Private Function FormatTime(ByVal TotalSeconds As Integer, ByVal PeriodSeconds As String, ByVal ElapsedSeconds As Integer, ByVal ShowTotalTime As Boolean) As String
+    Private Function FormatTime(ByVal TotalSeconds As Integer, ByVal PeriodSeconds As Integer, ByVal ElapsedSeconds As Integer, ByVal ShowTotalTime As Boolean) As String
         Dim TimeDiff As TimeSpan
         'compute total time remaining
         If ShowTotalTime Then
             TimeDiff = New TimeSpan(0, 0, TotalSeconds - ElapsedSeconds)
-        ElseIf CDbl(PeriodSeconds) > 0 Then
+        ElseIf PeriodSeconds > 0 Then
             ' Mod binds tighter than subtraction, so this is the period minus the seconds into the
             ' current period. Period 60 at elapsed 75 gives 60 - 15 = 45, shown as "0:45". Before
             ' the first session the period is 0 and the time left stays 0, shown as "0:00".
-            TimeDiff = New TimeSpan(0, 0, CDbl(PeriodSeconds) - ElapsedSeconds Mod CDbl(PeriodSeconds))
+            TimeDiff = New TimeSpan(0, 0, PeriodSeconds - ElapsedSeconds Mod PeriodSeconds)
         End If
         ' Minutes come from Floor(TotalMinutes), so an hour or more stays in minutes: 3525 seconds
         ' shows "58:45" and 5400 shows "90:00". Seconds are padded to two digits.
