@@ -28,6 +28,6 @@ Public Class Expired
     End Sub
 
     Private Sub SetPromo()
-        MainForm.CurrentPromo = MainForm.PromotionList(3)
+        MainForm.CurrentPromo = MainForm.PromotionList(MainForm.Promotions.Upgrade)
     End Sub
 End Class
