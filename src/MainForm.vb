@@ -494,7 +494,7 @@ Public Class MainForm
         Dim encoder As New System.Text.ASCIIEncoding
         buffer = encoder.GetBytes(QueryString)
 
-        Dim request As System.Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create("http://www.songswitch.example/api"), Net.HttpWebRequest)
+        Dim request As System.Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(BASE_URL & "/api"), Net.HttpWebRequest)
         request.Method = "POST"
         request.ContentType = "application/x-www-form-urlencoded"
         request.ContentLength = buffer.Length
