@@ -65,7 +65,7 @@ Public Class MainForm
         Upgrade
     End Enum
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If m_iTunesPlayer IsNot Nothing Then Exit Sub ' Mono loads the form again when ShowInTaskbar recreates its handle
         m_iTunesPlayer = New iTunesPlayer
 
